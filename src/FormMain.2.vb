@@ -389,6 +389,7 @@ Partial Public Class FormMain
             End If
         End If
 
+        FormReport.LabelResult.Text = resultmessage
         FormReport.ShowDialog()
         ' OK saves under an automatic name. Any other result except Cancel asks for a file name
         ' instead.

@@ -153,17 +153,7 @@ Partial Public Class FormMain
 
                 sIn = inStreamReader.ReadLine()
                 Do While Not sIn Is Nothing
-                    ' InStr = 1 means the line starts with the literal. Only the eight-character
-                    ' key goes through SimpleCrypt; the text after it is copied unchanged.
-                    If InStr(sIn, "License=ñð") = 1 Then
-                        outStreamWriter.WriteLine(SimpleCrypt("License=") + sIn.Substring(8))
-                    ElseIf InStr(sIn, "Ìéãåîóå=ñð") = 1 Then
-                        outStreamWriter.WriteLine("License=" + sIn.Substring(8))
-                    Else
-                        ' Every other line goes through SimpleCrypt whichever direction is meant;
-                        ' the code does not tell encrypting from decrypting.
-                        outStreamWriter.WriteLine(SimpleCrypt(sIn))
-                    End If
+                    outStreamWriter.WriteLine(CryptLine(sIn))
                     sIn = inStreamReader.ReadLine()
                 Loop
                 inStreamReader.Close()
@@ -176,6 +166,26 @@ Partial Public Class FormMain
         End If
 
     End Sub
+
+    ''' <summary>
+    ''' Converts one line of a specification; the conversion is its own inverse, so IniFile reads
+    ''' an encrypted specification through it too.
+    ''' </summary>
+    Friend Shared Function CryptLine(ByVal sIn As String) As String
+
+        ' InStr = 1 means the line starts with the literal. Only the eight-character
+        ' key goes through SimpleCrypt; the text after it is copied unchanged.
+        If InStr(sIn, "License=ñð") = 1 Then
+            Return SimpleCrypt("License=") + sIn.Substring(8)
+        ElseIf InStr(sIn, "Ìéãåîóå=ñð") = 1 Then
+            Return "License=" + sIn.Substring(8)
+        Else
+            ' Every other line goes through SimpleCrypt whichever direction is meant;
+            ' the code does not tell encrypting from decrypting.
+            Return SimpleCrypt(sIn)
+        End If
+
+    End Function
 
     Private Sub ButtonClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonClose.Click
 

@@ -620,7 +620,7 @@ Partial Public Class FormMain
     ''' returns the input for codes other than 128. Asc and Chr use the system ANSI code page, so
     ''' codes above 127 depend on it.
     ''' </summary>
-    Private Function SimpleCrypt(ByVal Text As String) As String
+    Private Shared Function SimpleCrypt(ByVal Text As String) As String
         Dim lIndex As Integer
         Dim lTemp As String
         For lIndex = 1 To Len(Text)
