@@ -183,9 +183,9 @@ Partial Public Class FormMain
         If TextBoxProject.Text.Trim <> "" Then
             htmlString = htmlString + TextBoxProject.Text + "<br>"
         Else
-            ' Without a project name, the last folder segment is used. A path ending in "\" gives
-            ' an empty name here.
-            htmlString = htmlString + TextBoxFolder.Text.Substring(TextBoxFolder.Text.LastIndexOf("\") + 1) + "<br>"
+            ' Without a project name, the last folder segment is used. A path ending in a separator
+            ' gives an empty name here.
+            htmlString = htmlString + TextBoxFolder.Text.Substring(TextBoxFolder.Text.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1) + "<br>"
         End If
 
         htmlString = htmlString + TextBoxFolder.Text + "<br>"
@@ -403,9 +403,9 @@ Partial Public Class FormMain
                 End If
 
                 reportstamp = Now
-                ' "hh" is the 12-hour clock with no AM/PM marker, so 02:05:09 and 14:05:09 on the
-                ' same day give the same name "…-020509.html".
-                reportfilename = reportdirectory + Format(reportstamp, "yyMMdd-hhmmss") + ".html"
+                ' "HH" is the 24-hour clock, so 02:05:09 and 14:05:09 on the same day give
+                ' "…-020509.html" and "…-140509.html".
+                reportfilename = reportdirectory + Format(reportstamp, "yyMMdd-HHmmss") + ".html"
             Else
                 If SaveFileDialog2.ShowDialog() = DialogResult.OK Then
                     reportdirectory = GetDirFromPath(SaveFileDialog2.FileName)
@@ -415,7 +415,7 @@ Partial Public Class FormMain
                 End If
             End If
 
-            If Dir(reportdirectory, FileAttribute.Directory) = "" Then
+            If Not System.IO.Directory.Exists(reportdirectory) Then
                 MkDir(reportdirectory)
             End If
 

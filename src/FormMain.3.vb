@@ -306,9 +306,9 @@ Partial Public Class FormMain
     Private Function GetDirFromPath(ByVal path As String) As String
 
         Try
-            ' Keeps the trailing backslash: "C:\P\a.ini" gives "C:\P\". A path without a backslash
+            ' Keeps the trailing separator: "C:\P\a.ini" gives "C:\P\". A path without a separator
             ' gives "".
-            GetDirFromPath = path.Substring(0, path.LastIndexOf("\") + 1)
+            GetDirFromPath = path.Substring(0, path.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
         Catch ex As Exception
             GetDirFromPath = ""
         End Try
@@ -319,8 +319,8 @@ Partial Public Class FormMain
 
         Dim i As Integer, s As String
         Try
-            i = path.LastIndexOf("\")
-            ' Throws when there is no backslash, which makes the result "". For example
+            i = path.LastIndexOf(IO.Path.DirectorySeparatorChar)
+            ' Throws when there is no separator, which makes the result "". For example
             ' "C:\P\a.dwg" gives "a.dwg".
             s = path.Substring(0, i)
             GetFileFromPath = path.Substring(i + 1, path.Length - i - 1)
@@ -355,8 +355,8 @@ Partial Public Class FormMain
         Try
             For Each d As String In System.IO.Directory.GetDirectories(sDir)
                 ReDim Preserve DirListFromFilesystem(DirListFromFilesystem.Length)
-                ' Each entry ends with a backslash, in depth-first order.
-                DirListFromFilesystem(DirListFromFilesystem.Length - 1) = d & "\"
+                ' Each entry ends with a separator, in depth-first order.
+                DirListFromFilesystem(DirListFromFilesystem.Length - 1) = d & IO.Path.DirectorySeparatorChar
                 DirSearch(d)
             Next
         Catch excpt As System.Exception

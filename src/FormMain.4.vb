@@ -175,8 +175,8 @@ Partial Public Class FormMain
                 End If
             End If
         End If
-        If justFolder And ic = 2 Or Not justFolder Then
-            If iniFile.GetString("Files", "Files.Name.F3", "False") = "True" And Not justFolder Then
+        If justFolder And ic = 3 Or Not justFolder Then
+            If iniFile.GetString("Files", "Files.Name.F3", "False") = "True" Then
                 testString = iniFile.GetString("Files.Name.F3", "Filename", "")
                 If testString <> "" Then
                     For i = 0 To FileList3.Length - 1

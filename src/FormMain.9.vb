@@ -161,12 +161,12 @@ Partial Public Class FormMain
                             ' Each leading "..\" drops three characters from the reference and one
                             ' folder from the drawing's path. Example: drawing in C:\P\A\B with
                             ' reference ..\..\X\x.dwg resolves to C:\P\X\x.dwg. Once the drawing
-                            ' path has no backslash left, further levels are dropped from the
+                            ' path has no separator left, further levels are dropped from the
                             ' reference only.
                             While InStr(xrefsokvag, "..\") > 0
                                 xrefsokvag = xrefsokvag.Substring(3)
-                                If InStr(sokvag, "\") > 0 Then
-                                    sokvag = sokvag.Substring(0, sokvag.LastIndexOf("\"))
+                                If InStr(sokvag, IO.Path.DirectorySeparatorChar) > 0 Then
+                                    sokvag = sokvag.Substring(0, sokvag.LastIndexOf(IO.Path.DirectorySeparatorChar))
                                 End If
                             End While
                             xrefsokvag = sokvag & "\" & xrefsokvag
