@@ -494,6 +494,7 @@ Partial Public Class FormMain
             Next
             If Not lBlockFound Then
                 strError = "<tr><td class=""nmiddle""><b>Attribut i blocket</b></td>" & "<td class=""wmiddle""><font color=red><img src=cancel.gif>Hittade inget block att kontrollera attribut på.</font></td></tr>"
+                noErrors = noErrors + 1
             Else
                 strError = "<tr><td class=""nmiddle""><b>Attribut i blocket</b></td>" & "<td class=""wmiddle"">" & strError & "</td></tr>"
             End If

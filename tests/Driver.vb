@@ -1,5 +1,8 @@
 Imports System.Reflection
 
+' Windows Forms under Mono, and the settings folder that each test points at, are for one test at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Drives FormMain as the program does: a per-user settings folder in a temporary folder, the
 ''' form's private fields and methods reached by reflection, and modal dialogs read and closed.
