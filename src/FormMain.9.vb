@@ -29,9 +29,10 @@ Partial Public Class FormMain
                     j = InStr(test, ":", CompareMethod.Text)
                     Dim lts As Double
                     If j > 0 Then
-                        ' "a:b" is read as the ratio a/b: "1:50" gives 0.02. Both parts go through
-                        ' CInt, so they are rounded to whole numbers before dividing.
-                        lts = CInt(test.Substring(0, j - 1)) / CInt(test.Substring(j))
+                        ' "a:b" is read as the scale factor b/a, as LTSCALE holds it: "1:50" gives
+                        ' 50. Both parts go through CInt, so they are rounded to whole numbers
+                        ' before dividing.
+                        lts = CInt(test.Substring(j)) / CInt(test.Substring(0, j - 1))
                     Else
                         ' CDbl parses with the current culture, so the decimal separator in the
                         ' setting must match it.

@@ -81,7 +81,7 @@ Public Class DrawingTests
     <Fact>
     Public Sub ContentCheckReportsEachDrawing()
         Using d As New Driver
-            Drawing(d, "A/pass.dwg", "DWG,32", "VAR,TILEMODE,0", "VAR,LTSCALE,0.02", "VAR,INSUNITS,6", "LAYOUT,Model,0,0", "LAYOUT,A3,420,297")
+            Drawing(d, "A/pass.dwg", "DWG,32", "VAR,TILEMODE,0", "VAR,LTSCALE,50", "VAR,INSUNITS,6", "LAYOUT,Model,0,0", "LAYOUT,A3,420,297")
             Drawing(d, "B/fail.dwg", "DWG,24", "VAR,TILEMODE,1", "VAR,LTSCALE,1", "VAR,INSUNITS,4", "LAYOUT,Model,0,0", "LAYOUT,A1,841,594")
             Run(d, True, SimpleChecks)
             Assert.Equal({0}, Errors(d, 1))
@@ -118,8 +118,8 @@ Public Class DrawingTests
     <Fact>
     Public Sub ShowAllOffLeavesPassingRowsOutButCountsErrors()
         Using d As New Driver
-            Drawing(d, "A/pass.dwg", "DWG,32", "VAR,TILEMODE,0", "VAR,LTSCALE,0.02", "VAR,INSUNITS,6", "LAYOUT,Model,0,0", "LAYOUT,A3,420,297")
-            Drawing(d, "B/fail.dwg", "DWG,32", "VAR,TILEMODE,1", "VAR,LTSCALE,0.02", "VAR,INSUNITS,6", "LAYOUT,Model,0,0", "LAYOUT,A3,420,297")
+            Drawing(d, "A/pass.dwg", "DWG,32", "VAR,TILEMODE,0", "VAR,LTSCALE,50", "VAR,INSUNITS,6", "LAYOUT,Model,0,0", "LAYOUT,A3,420,297")
+            Drawing(d, "B/fail.dwg", "DWG,32", "VAR,TILEMODE,1", "VAR,LTSCALE,50", "VAR,INSUNITS,6", "LAYOUT,Model,0,0", "LAYOUT,A3,420,297")
             Run(d, False, SimpleChecks)
             Assert.DoesNotContain("<tr><td class=""nmiddle""><b>", Report(d, 1).Replace("<b>Fil</td>", ""))
             Assert.Equal({0}, Errors(d, 1))
