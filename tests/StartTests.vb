@@ -113,6 +113,32 @@ Public Class StartTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' FormReport shows the result and gives the three answers that ButtonStart_Click reads: OK
+    ''' saves under an automatic name, another result asks for a name, Cancel saves nothing.
+    ''' </summary>
+    <Fact>
+    Public Sub ReportDialogGivesTheThreeAnswers()
+        For Each answer In {New With {.Button = "ButtonSave", .Result = DialogResult.OK},
+                            New With {.Button = "ButtonSaveAs", .Result = DialogResult.Yes},
+                            New With {.Button = "ButtonCancel", .Result = DialogResult.Cancel}}
+            Using report As New DWG_kontrollanten.FormReport
+                Dim controls = GetType(DWG_kontrollanten.FormReport)
+                Dim shown As String = ""
+                CType(controls.GetProperty("LabelResult", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(report), Label).Text = "2 fel"
+                Dim timer As New Timer With {.Interval = 100}
+                AddHandler timer.Tick, Sub()
+                                           timer.Stop()
+                                           shown = String.Join("|", report.Controls.Cast(Of Control).Select(Function(c) c.Text))
+                                           CType(controls.GetProperty(answer.Button, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(report), Button).PerformClick()
+                                       End Sub
+                timer.Start()
+                Assert.Equal(answer.Result, report.ShowDialog())
+                Assert.StartsWith("2 fel|", shown)
+            End Using
+        Next
+    End Sub
+
     Private Shared Sub ExpectStop(ByVal d As Driver, ByVal folder As String, ByVal message As String, ParamArray spec() As String)
         d.Control(Of TextBox)("TextBoxIni").Text = If(spec.Length = 0, Path.Combine(d.Folder, "none.ini"), d.Write("spec.ini", spec))
         d.Control(Of TextBox)("TextBoxFolder").Text = folder
