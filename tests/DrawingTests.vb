@@ -85,7 +85,7 @@ Public Class DrawingTests
             Drawing(d, "B/fail.dwg", "DWG,24", "VAR,TILEMODE,1", "VAR,LTSCALE,1", "VAR,INSUNITS,4", "LAYOUT,Model,0,0", "LAYOUT,A1,841,594")
             Run(d, True, SimpleChecks)
             Assert.Equal({0}, Errors(d, 1))
-            Assert.Equal(6, CountOf(Report(d, 1), "ok.gif"))
+            Assert.Equal(6, Driver.CountOf(Report(d, 1), "ok.gif"))
             Assert.Equal({6}, Errors(d, 2))
             Assert.Equal(6, d.Control(Of Integer)("noOfglobalErrors"))
             Dim failed As String = Report(d, 2)
@@ -253,9 +253,5 @@ Public Class DrawingTests
             Assert.Equal({4}, Errors(d, 1))
         End Using
     End Sub
-
-    Private Shared Function CountOf(ByVal text As String, ByVal part As String) As Integer
-        Return (text.Length - text.Replace(part, "").Length) \ part.Length
-    End Function
 
 End Class

@@ -109,6 +109,10 @@ Public Class Driver
         SetField("htmlString", "")
     End Sub
 
+    Public Shared Function CountOf(ByVal text As String, ByVal part As String) As Integer
+        Return (text.Length - text.Replace(part, "").Length) \ part.Length
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Form.Dispose()
         Directory.Delete(Folder, True)

@@ -31,7 +31,7 @@ Public Class FolderAndFileTests
             Assert.True(CBool(args(1)))
             Dim html As String = d.Control(Of String)("htmlString")
             Assert.Contains("<img src=cancel.gif>" & Path.Combine(top, "X") & "/</font>", html)
-            Assert.Equal(1, CountOf(html, "cancel.gif"))
+            Assert.Equal(1, Driver.CountOf(html, "cancel.gif"))
             Assert.Equal(1, d.Control(Of Integer)("noOfglobalErrors"))
         End Using
     End Sub
@@ -46,7 +46,7 @@ Public Class FolderAndFileTests
             Assert.Contains("Filnamn som inte är godkända:</b><br><font color=red><img src=cancel.gif>" & Path.Combine(top, "A/B/bad.dwg") & " (K-nnn)</font>", html)
             Assert.Contains("Dessa kontrolleras ej vidare:</b><br><font color=red><img src=cancel.gif>" & Path.Combine(top, "X/stray.dwg") & "</font>", html)
             Assert.Contains("Dubletter finns av följande filer:</b><br><font color=red><img src=cancel.gif>K-100.dwg</font>", html)
-            Assert.Equal(3, CountOf(html, "cancel.gif"))
+            Assert.Equal(3, Driver.CountOf(html, "cancel.gif"))
             Assert.Equal(3, d.Control(Of Integer)("noOfglobalErrors"))
         End Using
     End Sub
@@ -72,13 +72,9 @@ Public Class FolderAndFileTests
             d.Invoke("CheckFiles", folder, True, 3)
             Dim html As String = d.Control(Of String)("htmlString")
             Assert.Contains("<img src=cancel.gif>" & Path.Combine(folder, "bad.dwg") & "</font>", html)
-            Assert.Equal(1, CountOf(html, "cancel.gif"))
+            Assert.Equal(1, Driver.CountOf(html, "cancel.gif"))
             Assert.Equal(1, d.Control(Of Integer)("noOfglobalErrors"))
         End Using
     End Sub
-
-    Private Shared Function CountOf(ByVal text As String, ByVal part As String) As Integer
-        Return (text.Length - text.Replace(part, "").Length) \ part.Length
-    End Function
 
 End Class
