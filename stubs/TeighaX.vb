@@ -115,12 +115,12 @@ Namespace TeighaX
                     Case "PLINE"
                         LayoutBlock(f(1)).Entities.Add(New AcadEntity With {.ObjectName = "AcDbPolyline", .Layer = f(2), .Closed = f(3) = "1"})
                     Case "BLOCK"
-                        blockList.Items.Add(New AcadBlock With {.Name = f(1), .OwnerID = blockList.GetHashCode()})
+                        blockList.Items.Add(New AcadBlock With {.Name = f(1)})
                     Case "ATTDEF"
                         FindBlock(f(1)).Entities.Add(New AcadEntity With {.ObjectName = "AcDbAttributeDefinition", .TagString = f(2), .PromptString = f(3)})
                     Case "XREF"
                         blockList.Items.Add(New AcadBlock With {.Name = f(1), .IsXRef = True, .Path = f(2), .isFromOverlayReference = f(3) = "1",
-                                            .isUnloaded = f(4) = "1", .OwnerID = blockList.GetHashCode()})
+                                            .isUnloaded = f(4) = "1"})
                     Case "INSERT"
                         Dim reference As New AcadEntity With {.ObjectName = "AcDbBlockReference", .Name = f(2)}
                         For i As Integer = 3 To f.Length - 1
