@@ -215,9 +215,9 @@ Partial Public Class FormMain
         ErrorCount = 0
         If Not justFolder Then
             FileSearch(topDir)
-            ' The per-file search runs only when the filesystem holds more files than the three
-            ' lists together. Equal or smaller counts skip it.
-            If FileListAll1.Length + FileListAll2.Length + FileListAll3.Length < FileListFromFilesystem.Length Then
+            ' Every file found is looked up in the three lists; their counts tell nothing, since a
+            ' folder in two lists counts its files twice.
+            If FileListFromFilesystem.Length > 0 Then
 
                 For i = 0 To FileListFromFilesystem.Length - 1
                     Found = False
@@ -254,7 +254,7 @@ Partial Public Class FormMain
                     End If
 
                 Next
-                htmlString &= "<br><br>"
+                If ErrorCount > 0 Then htmlString &= "<br><br>"
             End If
         End If
         noOfglobalErrors = noOfglobalErrors + ErrorCount

@@ -460,10 +460,8 @@ DoNextFile3:
             strVersion = iniFile.GetString("AutoCad.Versions.Minversion.F" & iList, "Version", "")
             If strVersion <> "" Then
                 Try
-                    ' If OriginalFileType fails, strReport is still empty, so no row is written
-                    ' and no error is counted.
-                    odaHost.OriginalFileType(odaApp.ActiveDocument, AcadVersion)
                     strReport = "<tr><td class=""nmiddle""><b>Minimiversion, AutoCad</b></td>"
+                    odaHost.OriginalFileType(odaApp.ActiveDocument, AcadVersion)
                     ' The higher number counts as newer. With Version 30 and a file reporting 27,
                     ' 30 > 27 gives an error; an equal or higher file version passes.
                     If CInt(strVersion) > CInt(AcadVersion) Then
@@ -479,7 +477,8 @@ DoNextFile3:
                     End If
 
                 Catch ex As Exception
-                    'Ingen resultatet
+                    strReport = strReport & "<td class=""wmiddle""><font color=red><img src=cancel.gif>Kontrollen kunde inte genomföras.</font></td></tr>"
+                    iErrors = iErrors + 1
                 End Try
             End If
 
@@ -503,8 +502,8 @@ DoNextFile3:
         strReport = ""
         If iniFile.GetString("AutoCad.Versions", "AutoCad.Versions.AllowedVersions.F" & iList, "False") = "True" Then
             Try
-                odaHost.OriginalFileType(odaApp.ActiveDocument, AcadVersion)
                 strReport = strReport & "<tr><td class=""nmiddle""><b>Tillåtna versioner, AutoCad</b></td>"
+                odaHost.OriginalFileType(odaApp.ActiveDocument, AcadVersion)
                 Item = 1
                 VersionApproved = False
                 ' Allowed versions are read from keys 1, 2, 3 and so on. The scan stops at the
@@ -533,7 +532,8 @@ DoNextFile3:
                     strReport = strReport & "<td class=""wmiddle""><font color=green><img src=ok.gif>Filen är sparad i en tillåten version.</font></td></tr>"
                 End If
             Catch ex As Exception
-                'Ingen resultatet
+                strReport = strReport & "<td class=""wmiddle""><font color=red><img src=cancel.gif>Kontrollen kunde inte genomföras.</font></td></tr>"
+                iErrors = iErrors + 1
             End Try
 
             If strReport <> "" Then

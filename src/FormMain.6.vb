@@ -419,7 +419,7 @@ Partial Public Class FormMain
 
                 ' The setting text is converted implicitly to Double, and the default "0" demands
                 ' an exact match after rounding. If the text cannot be converted, the exception
-                ' skips the whole walk, and the row then reads as all sizes approved.
+                ' skips the whole walk, and the check fails.
                 fTol = iniFile.GetString("AutoCad.Text.Size.F" & iList, "Tolerance", "0")
 
                 layouts = odaApp.ActiveDocument.Layouts
@@ -633,7 +633,10 @@ Partial Public Class FormMain
 
 
             Catch ex As Exception
-
+                If iNoOfErrors = 0 Then
+                    strFontList = strFontList & "<td class=""wmiddle""><font color=red><img src=cancel.gif>Kontrollen kunde inte genomföras"
+                    iNoOfErrors = iNoOfErrors + 1
+                End If
             End Try
 
             If iNoOfErrors = 0 Then ' ALLT GODKÄNT

@@ -172,7 +172,7 @@ Partial Public Class FormMain
                 ' Count includes the Model layout, so one is subtracted. With Maximum 3, a file
                 ' with Model plus three paper layouts (Count 4) passes.
                 If CInt(odaApp.ActiveDocument.Layouts.Count() - 1) > CInt(sLayoutAntal) Then
-                    strError = strError & "<td class=""wmiddle""><font color=red><img src=cancel.gif>Filen har för många layouter (" & CStr(odaApp.ActiveDocument.Layouts.Count) & ").</font></td></tr>"
+                    strError = strError & "<td class=""wmiddle""><font color=red><img src=cancel.gif>Filen har för många layouter (" & CStr(odaApp.ActiveDocument.Layouts.Count - 1) & ").</font></td></tr>"
                     noErrors = noErrors + 1
                 Else
                     strError = strError & "<td class=""wmiddle""><font color=green><img src=ok.gif>Filen har ett godkänt antal layouter.</font></td></tr>"
@@ -235,8 +235,7 @@ Partial Public Class FormMain
             If sTileMode <> "" Then
                 Try
                     ' TILEMODE is 1 in model space and 0 when a layout is current. A non-numeric
-                    ' Tilemode setting, or a failure reading the variable, is swallowed and counts
-                    ' no error.
+                    ' Tilemode setting, or a failure reading the variable, fails the check.
                     Dim sTileModeFile = odaApp.ActiveDocument.GetVariable("TILEMODE")
                     If CInt(sTileMode) = 0 Then
                         strReportText = "<tr><td class=""nmiddle""><b>Sparad i Layout</b></td>"
@@ -250,6 +249,9 @@ Partial Public Class FormMain
                         strReportText = strReportText & "<td class=""wmiddle""><font color=green><img src=ok.gif>Ja</font></td></tr>"
                     End If
                 Catch ex As Exception
+                    If strReportText = "" Then strReportText = "<tr><td class=""nmiddle""><b>Tilemode</b></td>"
+                    strReportText = strReportText & "<td class=""wmiddle""><font color=red><img src=cancel.gif>Kontrollen kunde inte genomföras.</font></td></tr>"
+                    noErrors = noErrors + 1
                 End Try
             End If
             If strReportText <> "" Then
@@ -288,8 +290,8 @@ Partial Public Class FormMain
             Try
                 Dim odaLayout As OdaX.IAcadLayout
                 Dim size1, size2 As Double
-                ' Any exception ends the loop silently. Layouts already flagged keep their error,
-                ' and the remaining ones are not checked.
+                ' Any exception ends the loop. Layouts already flagged keep their error, and the
+                ' remaining ones are not checked; with none flagged, the check fails.
                 For Each odaLayout In odaApp.ActiveDocument.Layouts
                     ' The Model layout and the paper layouts are each checked unless their Model
                     ' or Layout setting differs from "True".
@@ -333,6 +335,10 @@ Partial Public Class FormMain
                     End If
                 Next
             Catch ex As Exception
+                If noErrors = 0 Then
+                    strError = strError & "<td class=""wmiddle""><font color=red><img src=cancel.gif>Kontrollen kunde inte genomföras"
+                    noErrors = noErrors + 1
+                End If
             End Try
             If noErrors = 0 Then
                 strError = strError & "<td class=""wmiddle""><font color=green><img src=ok.gif>Samtliga layouter i godkänt format.</font></td></tr>"

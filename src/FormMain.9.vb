@@ -55,6 +55,8 @@ Partial Public Class FormMain
                     report &= "<td class=""wmiddle""><font color=green><img src=ok.gif>Godkänd linjeskala.</font></td></tr>"
                 End If
             Catch ex As Exception
+                report &= "<td class=""wmiddle""><font color=red><img src=cancel.gif>Kontrollen kunde inte genomföras.</font></td></tr>"
+                NoOfErrors = NoOfErrors + 1
             End Try
             'avsluta linjeskalekontrollen
             If (NoOfErrors = 0) And (ShowAll = False) Then
@@ -100,6 +102,8 @@ Partial Public Class FormMain
                 End If
 
             Catch ex As Exception
+                report = report & "<td class=""wmiddle""><font color=red><img src=cancel.gif>Kontrollen kunde inte genomföras.</font></td></tr>"
+                NoOfErrors = NoOfErrors + 1
             End Try
             'Avsluta enhetskontrollen
             If (NoOfErrors = 0) And (ShowAll = False) Then

@@ -174,6 +174,13 @@ Public Class DrawingTests
             Assert.Equal(2, ErrorsOf(d, "plan.dwg"))
             Assert.Equal(0, ErrorsOf(d, "zok.dwg"))
         End Using
+        ' A tolerance that is no number stops the size check, and the drawing fails it.
+        Using d As New Driver
+            Drawing(d, "A/plan.dwg", "DWG,32", "VAR,LTSCALE,10", "STYLE,Standard,romans.shx", "LAYOUT,Model,0,0", "TEXT,Model,Standard,25")
+            Run(d, False, Check("Text", ".Size", 1, "1=2.5", "Tolerance=0.2 mm"))
+            Assert.Contains("<font color=red><img src=cancel.gif>Kontrollen kunde inte genomföras.", Row(d, "plan.dwg"))
+            Assert.Equal(1, ErrorsOf(d, "plan.dwg"))
+        End Using
     End Sub
 
     ''' <summary>
@@ -242,7 +249,7 @@ Public Class DrawingTests
                 Check("AttributeValues", "", 1, "1=title", "1.Check.1=SHEET", "1.Value.1=^P\d$", "1.Value.1.Description=P och en siffra",
                       "1.Check.2=DATE", "1.Value.2=."))
             Dim plan As String = Report(d, 1)
-            Assert.Contains("Filen har för många layouter (3).", plan)
+            Assert.Contains("Filen har för många layouter (2).", plan)
             Assert.Contains("Layout Plan matchar filnamnet.", plan)
             Assert.Contains("<font color=green><img src=ok.gif>Layout P1, TITLE: SHEET matchar layoutnamnet.</font><br>" &
                             "<font color=red><img src=cancel.gif>Layout Plan, TITLE: SHEET matchar inte layoutnamnet.</font>", plan)

@@ -49,6 +49,15 @@ Public Class FolderAndFileTests
             Assert.Equal(3, Driver.CountOf(html, "cancel.gif"))
             Assert.Equal(3, d.Control(Of Integer)("noOfglobalErrors"))
         End Using
+        ' A folder in two lists counts its files twice, and the files outside them are still found.
+        Using d As New Driver
+            Dim top As String = MakeTree(d, "[Folders]", "F1=f1.txt", "F2=f1.txt", "[Checks]", "Files=True")
+            d.Invoke("LoadFoldersAndFiles", top, False, 0)
+            d.Invoke("CheckFiles", top, False, 0)
+            Dim html As String = d.Control(Of String)("htmlString")
+            Assert.Contains("<img src=cancel.gif>" & Path.Combine(top, "X/stray.dwg") & "</font>", html)
+            Assert.Equal(2, d.Control(Of Integer)("noOfglobalErrors"))
+        End Using
     End Sub
 
     ''' <summary>
