@@ -477,7 +477,7 @@ DoNextFile3:
                     End If
 
                 Catch ex As Exception
-                    strReport = strReport & "<td class=""wmiddle""><font color=red><img src=cancel.gif>Kontrollen kunde inte genomföras.</font></td></tr>"
+                    strReport = strReport & CheckFailed & ".</font></td></tr>"
                     iErrors = iErrors + 1
                 End Try
             End If
@@ -532,7 +532,7 @@ DoNextFile3:
                     strReport = strReport & "<td class=""wmiddle""><font color=green><img src=ok.gif>Filen är sparad i en tillåten version.</font></td></tr>"
                 End If
             Catch ex As Exception
-                strReport = strReport & "<td class=""wmiddle""><font color=red><img src=cancel.gif>Kontrollen kunde inte genomföras.</font></td></tr>"
+                strReport = strReport & CheckFailed & ".</font></td></tr>"
                 iErrors = iErrors + 1
             End Try
 

@@ -634,7 +634,7 @@ Partial Public Class FormMain
 
             Catch ex As Exception
                 If iNoOfErrors = 0 Then
-                    strFontList = strFontList & "<td class=""wmiddle""><font color=red><img src=cancel.gif>Kontrollen kunde inte genomföras"
+                    strFontList = strFontList & CheckFailed
                     iNoOfErrors = iNoOfErrors + 1
                 End If
             End Try

@@ -250,7 +250,7 @@ Partial Public Class FormMain
                     End If
                 Catch ex As Exception
                     If strReportText = "" Then strReportText = "<tr><td class=""nmiddle""><b>Tilemode</b></td>"
-                    strReportText = strReportText & "<td class=""wmiddle""><font color=red><img src=cancel.gif>Kontrollen kunde inte genomföras.</font></td></tr>"
+                    strReportText = strReportText & CheckFailed & ".</font></td></tr>"
                     noErrors = noErrors + 1
                 End Try
             End If
@@ -336,7 +336,7 @@ Partial Public Class FormMain
                 Next
             Catch ex As Exception
                 If noErrors = 0 Then
-                    strError = strError & "<td class=""wmiddle""><font color=red><img src=cancel.gif>Kontrollen kunde inte genomföras"
+                    strError = strError & CheckFailed
                     noErrors = noErrors + 1
                 End If
             End Try

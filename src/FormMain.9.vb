@@ -55,7 +55,7 @@ Partial Public Class FormMain
                     report &= "<td class=""wmiddle""><font color=green><img src=ok.gif>Godkänd linjeskala.</font></td></tr>"
                 End If
             Catch ex As Exception
-                report &= "<td class=""wmiddle""><font color=red><img src=cancel.gif>Kontrollen kunde inte genomföras.</font></td></tr>"
+                report &= CheckFailed & ".</font></td></tr>"
                 NoOfErrors = NoOfErrors + 1
             End Try
             'avsluta linjeskalekontrollen
@@ -102,7 +102,7 @@ Partial Public Class FormMain
                 End If
 
             Catch ex As Exception
-                report = report & "<td class=""wmiddle""><font color=red><img src=cancel.gif>Kontrollen kunde inte genomföras.</font></td></tr>"
+                report = report & CheckFailed & ".</font></td></tr>"
                 NoOfErrors = NoOfErrors + 1
             End Try
             'Avsluta enhetskontrollen

@@ -42,6 +42,8 @@ Partial Public Class FormMain
     Dim iniFile As IniFile                              ' Deklarerar en instans iniFile av IniFile
     Private htmlString As String                        ' Deklarerar en sträng för att behålla html-koden
     Private noOfglobalErrors As Integer
+    ' The start of the report cell of a check that could not be carried out; the caller closes it.
+    Private Const CheckFailed As String = "<td class=""wmiddle""><font color=red><img src=cancel.gif>Kontrollen kunde inte genomföras"
     ' Variabler vars värden skall sparas mellan anrop
     Private ShowAll As Boolean
     Private XrefReport As Boolean                       ' Flagga som styr om en klassisk kontrollrapport genereras eller en Comprima Freelance XRef-rapport
