@@ -4,9 +4,6 @@ Imports System.Text.RegularExpressions
 Partial Public Class FormMain
     Inherits Form
 
-#Region "Private variables etc"
-#End Region
-
     Private Sub LoadLayersFromIni()
         Dim i As Integer
 

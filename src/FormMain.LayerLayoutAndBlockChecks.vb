@@ -1,9 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports OdaX
-Imports TeighaX
-
 Partial Public Class FormMain
 	Inherits System.Windows.Forms.Form
 

@@ -1,7 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports VB = Microsoft.VisualBasic
 Imports System
 Partial Public Class FormMain
 	Inherits System.Windows.Forms.Form

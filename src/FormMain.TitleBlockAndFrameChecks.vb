@@ -1,26 +1,8 @@
-#Region "Imports"
-
-Imports System.Runtime.InteropServices
 Imports System.Text.RegularExpressions
-Imports System.Globalization.CultureInfo
-Imports Microsoft.Win32
-Imports System.Collections
-Imports System.Security.Principal
 Imports System.Net
-
-Imports System.Drawing
-
-Imports TeighaX
-Imports OdaX
-
-#End Region
 
 Partial Public Class FormMain
     Inherits System.Windows.Forms.Form
-
-#Region "Declarations"
-
-#End Region
 
 #Region "Check autocad.attributevalues"
 

@@ -1,8 +1,5 @@
 Option Strict On
 Option Explicit On
-Imports System.ComponentModel
-
-Imports TeighaX
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class FormMain
