@@ -8,7 +8,6 @@ Partial Public Class FormMain
     Private Sub FormMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim iniFile As IniFile
-        Dim justFoldersChecked As Boolean
 
         ' Dir with the Directory attribute returns an empty string when the folder is missing, so
         ' the settings folder under AppData is created only on the first run.
@@ -37,8 +36,7 @@ Partial Public Class FormMain
         TextBoxFolder.Text = iniFile.GetString("Settings", "Folder", "")
         TextBoxIni.Text = iniFile.GetString("Settings", "Inifile", "")
         TextBoxProject.Text = iniFile.GetString("Settings", "Project", "")
-        justFoldersChecked = (iniFile.GetString("Settings", "JustFolder", "False") = "True")
-        RadioButtonFolder.Checked = justFoldersChecked
+        RadioButtonFolder.Checked = (iniFile.GetString("Settings", "JustFolder", "False") = "True")
 
         ' Fills the folder choices from the project settings file so a saved folder-only mode
         ' shows its list at start.
@@ -386,15 +384,13 @@ Partial Public Class FormMain
 
     Private Sub LoadFilelist(ByVal iList As Integer)
 
-        Dim i As Integer
         Dim iFolder As Integer
 
         ' The four lists of one folder group grow together. Index k in FileList, FileListAll,
         ' FileListErrors and ReportList always refers to the same file. Only files directly inside
         ' each listed folder are taken, not files in its subfolders.
         If iList = 1 Then
-            i = DirList1.Length - 1
-            For iFolder = 0 To i
+            For iFolder = 0 To DirList1.Length - 1
                 ' A missing or unreadable listed folder adds no files, and the loop goes on.
                 Try
                     For Each f As String In System.IO.Directory.GetFiles(DirList1(iFolder))
@@ -417,8 +413,7 @@ Partial Public Class FormMain
         End If
 
         If iList = 2 Then
-            i = DirList2.Length - 1
-            For iFolder = 0 To i
+            For iFolder = 0 To DirList2.Length - 1
                 Try
                     For Each f As String In System.IO.Directory.GetFiles(DirList2(iFolder))
                         If UCase(GetExtFromPath(f)) = "DWG" Then
@@ -438,8 +433,7 @@ Partial Public Class FormMain
         End If
 
         If iList = 3 Then
-            i = DirList3.Length - 1
-            For iFolder = 0 To i
+            For iFolder = 0 To DirList3.Length - 1
                 Try
                     For Each f As String In System.IO.Directory.GetFiles(DirList3(iFolder))
                         If UCase(GetExtFromPath(f)) = "DWG" Then
@@ -521,7 +515,6 @@ Partial Public Class FormMain
                 End If
 
                 i = i + 1
-                s = iniFile.GetString("Folders", "F" & i, "")
 
             End While
 

@@ -375,8 +375,7 @@ Partial Public Class FormMain
         Next
 
         If ErrorCount = 0 Then
-            ' Inside the branch where ErrorCount is 0, this condition reduces to ShowAll.
-            If Not (ErrorCount = 0 And ShowAll = False) Then
+            If ShowAll = True Then
                 htmlString &= "<b>Dublettkontroll av filer genomförd.</b><br>"
                 htmlString &= "<font color=green><img src=ok.gif>Inga dubletter hittades.</font>"
                 htmlString &= "<br><br>"

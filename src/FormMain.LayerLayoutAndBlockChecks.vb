@@ -168,7 +168,7 @@ Partial Public Class FormMain
                 strError = "<tr><td class=""nmiddle""><b>Layouter (max antal)</b></td>"
                 ' Count includes the Model layout, so one is subtracted. With Maximum 3, a file
                 ' with Model plus three paper layouts (Count 4) passes.
-                If CInt(odaApp.ActiveDocument.Layouts.Count() - 1) > CInt(sLayoutAntal) Then
+                If odaApp.ActiveDocument.Layouts.Count - 1 > CInt(sLayoutAntal) Then
                     strError = strError & "<td class=""wmiddle""><font color=red><img src=cancel.gif>Filen har för många layouter (" & CStr(odaApp.ActiveDocument.Layouts.Count - 1) & ").</font></td></tr>"
                     noErrors = noErrors + 1
                 Else
@@ -296,7 +296,6 @@ Partial Public Class FormMain
                         odaLayout.GetPaperSize(size1, size2)
                         i = 1
                         strX = iniFile.GetString("AutoCad.Format.F" & iList, CStr(i), "")
-                        Dim temp1, temp2 As Integer
                         Dim treffad As Boolean = False
                         ' Entries are read from key "1" upward and stop at the first missing key,
                         ' so a gap in the numbering hides later entries. With no entries at all,
@@ -305,15 +304,13 @@ Partial Public Class FormMain
                             iPos2 = InStr(strX, ",")
                             ' An entry without a comma never matches.
                             If iPos2 > 0 Then
-                                temp1 = strX.Substring(0, iPos2 - 1)
-                                ilX = CInt(temp1)
-                                temp2 = strX.Substring(iPos2 + 1 - 1)
-                                ilY = CInt(temp2)
+                                ilX = CInt(strX.Substring(0, iPos2 - 1))
+                                ilY = CInt(strX.Substring(iPos2))
 
                                 ' Width and height are matched in the order given, each within the
                                 ' tolerance. Entry "420,297" with Tolerance 2 accepts 419×298 but
                                 ' not 297×420.
-                                If Math.Abs(CInt(ilX) - size1) <= tolerance And Math.Abs(CInt(ilY) - size2) <= tolerance Then
+                                If Math.Abs(ilX - size1) <= tolerance And Math.Abs(ilY - size2) <= tolerance Then
                                     treffad = True
                                 End If
                             End If
@@ -469,8 +466,6 @@ Partial Public Class FormMain
                             For iCounter2 = 0 To blk.Count - 1
                                 If CType(blk.Item(iCounter2), OdaX.IAcadEntity).ObjectName = "AcDbAttributeDefinition" Then
                                     If UCase(CType(blk.Item(iCounter2), OdaX.AcadEntity).TagString) = UCase(sBlockAttrib) Then
-                                        Dim konstValue As String
-                                        konstValue = CType(blk.Item(iCounter2), OdaX.AcadEntity).PromptString
                                         rc = True
                                     End If
                                 End If

@@ -18,7 +18,7 @@ Partial Public Class FormMain
             report = "<tr><td class=""nmiddle""><b>Linjeskala</b></td>"
             Try
                 'Kontrollera linjeskala (LTSCALE)
-                Dim ltscale As Object = DirectCast(odaApp.ActiveDocument, TeighaX.IAcadDocument).GetVariable("LTSCALE")
+                Dim ltscale As Object = odaApp.ActiveDocument.GetVariable("LTSCALE")
                 Dim lfound As Boolean = False
                 i = 1
                 test = iniFile.GetString("AutoCad.Scale.F" & iList, i, "")
@@ -81,7 +81,7 @@ Partial Public Class FormMain
             Try
 
                 'Kontrollera enhet
-                Dim insunits As Object = DirectCast(odaApp.ActiveDocument, TeighaX.IAcadDocument).GetVariable("INSUNITS")
+                Dim insunits As Object = odaApp.ActiveDocument.GetVariable("INSUNITS")
 
                 test = iniFile.GetString("AutoCad.Units.F" & iList, "Insunits", "")
                 If Not test = "" Then
@@ -115,12 +115,11 @@ Partial Public Class FormMain
         noOfglobalErrors = noOfglobalErrors + NoOfErrors
     End Sub
     Private Sub CheckXRef(ByVal ReportList() As String, ByVal FileListErrors() As Integer, ByVal iList As Integer, ByVal iPos As Integer)
-        Dim xrefFolder(9, 0) As String
         Dim NoOfErrors As Integer = 0
         Dim report As String = ""
         If iniFile.GetString("AutoCad.XRef", "AutoCad.XRef.F" & iList, "False") = "True" Then
             'Pröva att Xref lagringskatalog existerar.
-            Dim xrefblocks As OdaX.IAcadBlocks = DirectCast(odaApp.ActiveDocument, TeighaX.IAcadDocument).Blocks
+            Dim xrefblocks As OdaX.IAcadBlocks = odaApp.ActiveDocument.Blocks
             Dim xrefblock As OdaX.IAcadBlock
             For Each xrefblock In xrefblocks
 
@@ -128,7 +127,6 @@ Partial Public Class FormMain
 
                 If xrefblock.IsXRef Then
                     Dim xref As OdaX.IOdaBlock = xrefblock
-                    Dim ownerId = xref.OwnerID
                     ' The header is added only before the first line written for this reference,
                     ' so a reference with nothing to report adds nothing.
                     Dim xrefHeader As String = "<u>" & System.Net.WebUtility.HtmlEncode(xrefblock.Name) & ":</u>"
@@ -137,7 +135,7 @@ Partial Public Class FormMain
                     Dim layoutIPR As String = ""
                     Dim layout As OdaX.IAcadLayout
 
-                    For Each layout In DirectCast(odaApp.ActiveDocument, TeighaX.IAcadDocument).Layouts
+                    For Each layout In odaApp.ActiveDocument.Layouts
                         ' A layout is listed once for every block reference to this xref it holds,
                         ' so a name can repeat.
                         For Each name As Object In layout.Block
@@ -159,7 +157,7 @@ Partial Public Class FormMain
 
                     'Kontrollera sökvägen och att filen finns där
                     If iniFile.GetString("AutoCad.XRef.F" & iList, "MustExist", "False") = "True" Then
-                        Dim sokvag As String = DirectCast(odaApp.ActiveDocument, TeighaX.IAcadDocument).Path
+                        Dim sokvag As String = odaApp.ActiveDocument.Path
                         Dim xrefsokvag As String
                         If InStr(xref.Path, "..\") > 0 Then
                             xrefsokvag = xref.Path
@@ -432,7 +430,7 @@ Partial Public Class FormMain
     Private Function IsTextStyleInUse(ByVal odaDoc As TeighaX.AcadDocument, ByRef oTextStyle As OdaX.IAcadTextStyle) As Boolean
         Dim bIsUsed As Boolean = False
         Dim o As OdaX.IAcadEntity
-        For Each o In CType(odaDoc, TeighaX.IAcadDocument).ModelSpace
+        For Each o In odaDoc.ModelSpace
             If (o.ObjectName = "AcDbText") Then
                 If (UCase(CType(o, OdaX.IAcadText).StyleName) = UCase(oTextStyle.Name)) Then
                     bIsUsed = True

@@ -50,7 +50,6 @@ Namespace OdaX
         Public Property Name As String Implements IAcadBlockReference.Name
         Public Property TagString As String Implements IAcadAttributeReference.TagString
         Public Property TextString As String Implements IAcadAttributeReference.TextString
-        Public Property PromptString As String
         Public ReadOnly Attributes As New List(Of AcadEntity)
 
         Public Function GetAttributes() As Object Implements IAcadBlockReference.GetAttributes
@@ -77,7 +76,6 @@ Namespace OdaX
     Public Interface IOdaBlock
         Inherits IAcadBlock
         ReadOnly Property Path As String
-        ReadOnly Property OwnerID As Long
         ReadOnly Property isUnloaded As Boolean
         ReadOnly Property isFromOverlayReference As Boolean
     End Interface
@@ -93,7 +91,6 @@ Namespace OdaX
         Public Property Name As String Implements IAcadBlock.Name
         Public Property IsXRef As Boolean Implements IAcadBlock.IsXRef
         Public Property Path As String Implements IOdaBlock.Path
-        Public Property OwnerID As Long Implements IOdaBlock.OwnerID
         Public Property isUnloaded As Boolean Implements IOdaBlock.isUnloaded
         Public Property isFromOverlayReference As Boolean Implements IOdaBlock.isFromOverlayReference
 

@@ -117,7 +117,7 @@ Namespace TeighaX
                     Case "BLOCK"
                         blockList.Items.Add(New AcadBlock With {.Name = f(1)})
                     Case "ATTDEF"
-                        FindBlock(f(1)).Entities.Add(New AcadEntity With {.ObjectName = "AcDbAttributeDefinition", .TagString = f(2), .PromptString = f(3)})
+                        FindBlock(f(1)).Entities.Add(New AcadEntity With {.ObjectName = "AcDbAttributeDefinition", .TagString = f(2)})
                     Case "XREF"
                         blockList.Items.Add(New AcadBlock With {.Name = f(1), .IsXRef = True, .Path = f(2), .isFromOverlayReference = f(3) = "1",
                                             .isUnloaded = f(4) = "1"})
