@@ -19,10 +19,10 @@ Partial Public Class FormMain
         Dim noOfErrors As Integer = 0
         Dim temptext As String = ""
 
-        Dim AttributeNames() As String = {}
+        Dim BlockKeys() As String = {}
 
         Dim temp As String
-        Dim temp2 As String
+        Dim pattern As String
 
         Dim DWGLayout As OdaX.IAcadLayout
         Dim ObjectBlockDef As OdaX.IAcadBlock
@@ -31,7 +31,7 @@ Partial Public Class FormMain
         Dim ObjectBlockRefAttributes As Object
         Dim ObjectBlockRefAttribute As OdaX.IAcadAttributeReference
         Dim Found As Boolean
-        Dim FoundErr As Boolean
+        Dim BlockFound As Boolean
         Dim tempLayout As String
         Dim Description As String
 
@@ -39,7 +39,7 @@ Partial Public Class FormMain
         ' missing key, leaves noOfErrors at 0.
         If iniFile.GetString("AutoCad.AttributeValues", "AutoCad.AttributeValues.F" & iList, "False") = "True" Then
 
-            ' AttributeNames collects settings key numbers, not block names, for every listed
+            ' BlockKeys collects settings key numbers, not block names, for every listed
             ' block that is defined in the drawing. Their order follows the drawing's block table,
             ' and a name listed under two numbers is added twice. Reading stops at the first empty
             ' number, so a gap in the numbering hides all later entries.
@@ -49,8 +49,8 @@ Partial Public Class FormMain
                 temp = iniFile.GetString("AutoCad.AttributeValues.F" & iList, n, "")
                 Do Until temp = ""
                     If UCase(temp) = UCase(ObjectBlockDef.Name) Then
-                        ReDim Preserve AttributeNames(AttributeNames.Length)
-                        AttributeNames(AttributeNames.Length - 1) = n
+                        ReDim Preserve BlockKeys(BlockKeys.Length)
+                        BlockKeys(BlockKeys.Length - 1) = n
                     End If
                     n = n + 1
                     temp = iniFile.GetString("AutoCad.AttributeValues.F" & iList, n, "")
@@ -60,7 +60,7 @@ Partial Public Class FormMain
 
             ' When no listed block is defined in the drawing, that counts as one error, and the
             ' row is reported even with ShowAll off.
-            If AttributeNames.Length = 0 Then
+            If BlockKeys.Length = 0 Then
 
                 noOfErrors = noOfErrors + 1
                 temptext = "<tr><td class=""nmiddle""><b>Attributvärden per layout</b></td><td class=""wmiddle""><font color=red><img src=cancel.gif>Hittade ingen godkänd namnruta.</font></td></tr>"
@@ -75,9 +75,9 @@ Partial Public Class FormMain
 
                     tempLayout = ""
 
-                    For n = 0 To AttributeNames.Length - 1
+                    For n = 0 To BlockKeys.Length - 1
 
-                        FoundErr = False
+                        BlockFound = False
 
                         For Each ObjectEntity In DWGLayout.Block
 
@@ -85,9 +85,9 @@ Partial Public Class FormMain
 
                                 ObjectBlockRef = ObjectEntity
 
-                                If UCase(ObjectBlockRef.Name) = UCase(iniFile.GetString("AutoCad.AttributeValues.F" & iList, AttributeNames(n), "")) Then
+                                If UCase(ObjectBlockRef.Name) = UCase(iniFile.GetString("AutoCad.AttributeValues.F" & iList, BlockKeys(n), "")) Then
 
-                                    FoundErr = True
+                                    BlockFound = True
                                     ObjectBlockRefAttributes = ObjectBlockRef.GetAttributes
 
                                     i = 1
@@ -95,13 +95,13 @@ Partial Public Class FormMain
                                     ' 3 reads "3.Check.1" for the tag, "3.Value.1" for the pattern
                                     ' and "3.Value.1.Description" for the failure note, then
                                     ' "3.Check.2", until a Check key is empty.
-                                    temp = iniFile.GetString("AutoCad.AttributeValues.F" & iList, AttributeNames(n) & ".Check." & i, "")
+                                    temp = iniFile.GetString("AutoCad.AttributeValues.F" & iList, BlockKeys(n) & ".Check." & i, "")
                                     Do Until temp = ""
 
-                                        temp2 = iniFile.GetString("AutoCad.AttributeValues.F" & iList, AttributeNames(n) & ".Value." & i, "")
+                                        pattern = iniFile.GetString("AutoCad.AttributeValues.F" & iList, BlockKeys(n) & ".Value." & i, "")
                                         ' A check with an empty pattern is skipped entirely,
                                         ' including the not-found test for its tag.
-                                        If temp2 <> "" Then
+                                        If pattern <> "" Then
 
                                             Found = False
                                             For Each ObjectBlockRefAttribute In ObjectBlockRefAttributes
@@ -113,7 +113,7 @@ Partial Public Class FormMain
                                                     Found = True
 
                                                     'Test string
-                                                    Dim regexTemp As New Regex(temp2)
+                                                    Dim regexTemp As New Regex(pattern)
                                                     ' The pattern built above matches anywhere in the
                                                     ' value unless it is anchored with ^ and $. It is
                                                     ' case-sensitive unless the pattern says otherwise,
@@ -133,7 +133,7 @@ Partial Public Class FormMain
                                                         If tempLayout = "" Then tempLayout = "<u>" & WebUtility.HtmlEncode(DWGLayout.Name) & ", " & WebUtility.HtmlEncode(ObjectBlockRef.Name) & ":</u>"
                                                         tempLayout = tempLayout & "<br>"
                                                         tempLayout = tempLayout & "<font color=red><img src=cancel.gif>" & WebUtility.HtmlEncode(ObjectBlockRefAttribute.TagString) & " är felaktigt"
-                                                        Description = iniFile.GetString("AutoCad.AttributeValues.F" & iList, AttributeNames(n) & ".Value." & i & ".Description", "")
+                                                        Description = iniFile.GetString("AutoCad.AttributeValues.F" & iList, BlockKeys(n) & ".Value." & i & ".Description", "")
                                                         If Description <> "" Then tempLayout = tempLayout & " (" & Description & ")"
                                                         tempLayout = tempLayout & "</font>"
                                                         ' Errors are capped at one per check and drawing.
@@ -155,7 +155,7 @@ Partial Public Class FormMain
                                         End If
 
                                         i = i + 1
-                                        temp = iniFile.GetString("AutoCad.AttributeValues.F" & iList, AttributeNames(n) & ".Check." & i, "")
+                                        temp = iniFile.GetString("AutoCad.AttributeValues.F" & iList, BlockKeys(n) & ".Check." & i, "")
 
                                     Loop
                                 End If
@@ -171,9 +171,9 @@ Partial Public Class FormMain
 
                         ' Once a configured block is found in this layout, the remaining
                         ' configured blocks are not tried. Only the first one present, in
-                        ' AttributeNames order, is checked per layout, but every reference of that
+                        ' BlockKeys order, is checked per layout, but every reference of that
                         ' block in the layout is still checked.
-                        If FoundErr Then Exit For
+                        If BlockFound Then Exit For
 
                     Next
 
@@ -214,11 +214,11 @@ Partial Public Class FormMain
     ''' <param name="iPos">Position in ReportList and FileListErrors</param>
     Private Sub CheckAttributeValueLayout(ByVal ReportList() As String, ByVal FileListErrors() As Integer, ByVal iList As Integer, ByVal iPos As Integer)
 
-        Dim AttributeNames() As String = {}
+        Dim BlockKeys() As String = {}
 
         Dim n As Integer
         Dim temp As String
-        Dim temp2 As String
+        Dim tagName As String
         Dim noOfErrors As Integer = 0
         Dim temptext As String = ""
         Dim ObjectBlockDef As OdaX.IAcadBlock
@@ -233,8 +233,8 @@ Partial Public Class FormMain
                 temp = iniFile.GetString("AutoCad.AttributeValueLayout.F" & iList, n, "")
                 Do Until temp = ""
                     If UCase(temp) = UCase(ObjectBlockDef.Name) Then
-                        ReDim Preserve AttributeNames(AttributeNames.Length)
-                        AttributeNames(AttributeNames.Length - 1) = n
+                        ReDim Preserve BlockKeys(BlockKeys.Length)
+                        BlockKeys(BlockKeys.Length - 1) = n
                     End If
                     n = n + 1
                     temp = iniFile.GetString("AutoCad.AttributeValueLayout.F" & iList, n, "")
@@ -242,7 +242,7 @@ Partial Public Class FormMain
 
             Next ObjectBlockDef
 
-            If AttributeNames.Length = 0 Then
+            If BlockKeys.Length = 0 Then
 
                 noOfErrors = noOfErrors + 1
                 temptext = "<tr><td class=""nmiddle""><b>Layoutnamn = attributvärde</b></td><td class=""wmiddle""><font color=red><img src=cancel.gif>Hittade ingen namnruta för matchning av attributvärde.</font></td></tr>"
@@ -257,7 +257,7 @@ Partial Public Class FormMain
                 Dim ObjectBlockRefAttributes As Object
                 Dim ObjectBlockRefAttribute As OdaX.IAcadAttributeReference
                 Dim Found As Boolean
-                Dim FoundErr As Boolean
+                Dim BlockFound As Boolean
                 Dim tempLayout As String
 
                 temptext = ""
@@ -267,9 +267,9 @@ Partial Public Class FormMain
 
                     tempLayout = ""
 
-                    For n = 0 To AttributeNames.Length - 1
+                    For n = 0 To BlockKeys.Length - 1
 
-                        FoundErr = False
+                        BlockFound = False
 
                         For Each ObjectEntity In DWGLayout.Block
 
@@ -277,22 +277,22 @@ Partial Public Class FormMain
 
                                 ObjectBlockRef = ObjectEntity
 
-                                If UCase(ObjectBlockRef.Name) = UCase(iniFile.GetString("AutoCad.AttributeValueLayout.F" & iList, AttributeNames(n), "")) Then
+                                If UCase(ObjectBlockRef.Name) = UCase(iniFile.GetString("AutoCad.AttributeValueLayout.F" & iList, BlockKeys(n), "")) Then
 
-                                    FoundErr = True
+                                    BlockFound = True
                                     ObjectBlockRefAttributes = ObjectBlockRef.GetAttributes
 
                                     ' One ".Layout" key per block names the tag whose value must
                                     ' match the layout name. If it is empty, the block is skipped
-                                    ' without a message, yet FoundErr is already set, so no other
+                                    ' without a message, yet BlockFound is already set, so no other
                                     ' configured block is tried for this layout.
-                                    temp2 = iniFile.GetString("AutoCad.AttributeValueLayout.F" & iList, AttributeNames(n) & ".Layout", "")
-                                    If temp2 <> "" Then
+                                    tagName = iniFile.GetString("AutoCad.AttributeValueLayout.F" & iList, BlockKeys(n) & ".Layout", "")
+                                    If tagName <> "" Then
 
                                         Found = False
                                         For Each ObjectBlockRefAttribute In ObjectBlockRefAttributes
 
-                                            If UCase(ObjectBlockRefAttribute.TagString) = UCase(temp2) Then
+                                            If UCase(ObjectBlockRefAttribute.TagString) = UCase(tagName) Then
                                                 Found = True
 
                                                 If MatchAttributeToLayout(DWGLayout.Name, ObjectBlockRefAttribute.TextString) Then
@@ -311,7 +311,7 @@ Partial Public Class FormMain
 
                                         Next
                                         If Not Found Then
-                                            tempLayout = "<font color=red><img src=cancel.gif>Layout " & WebUtility.HtmlEncode(DWGLayout.Name) & ", " & WebUtility.HtmlEncode(ObjectBlockRef.Name) & ": " & temp2 & " hittades ej.</font>"
+                                            tempLayout = "<font color=red><img src=cancel.gif>Layout " & WebUtility.HtmlEncode(DWGLayout.Name) & ", " & WebUtility.HtmlEncode(ObjectBlockRef.Name) & ": " & tagName & " hittades ej.</font>"
                                             If noOfErrors = 0 Then noOfErrors = noOfErrors + 1
                                         End If
 
@@ -330,7 +330,7 @@ Partial Public Class FormMain
 
                         ' As in the attribute value check, only the first configured block present
                         ' in a layout is compared.
-                        If FoundErr Then Exit For
+                        If BlockFound Then Exit For
 
                     Next
 
@@ -366,11 +366,11 @@ Partial Public Class FormMain
     ''' </summary>
     Private Sub CheckFrame(ByVal ReportList() As String, ByVal FileListErrors() As Integer, ByVal iList As Integer, ByVal iPos As Integer)
 
-        Dim AttributeNames() As String = {}
+        Dim BlockKeys() As String = {}
 
         Dim n As Integer
         Dim temp As String
-        Dim temp3 As String
+        Dim forLayouts As String
         Dim noOfErrors As Integer = 0
         Dim temptext As String = ""
         Dim ObjectBlockDef As OdaX.IAcadBlock
@@ -383,8 +383,8 @@ Partial Public Class FormMain
                 temp = iniFile.GetString("AutoCad.Frame.F" & iList, n, "")
                 Do Until temp = ""
                     If UCase(temp) = UCase(ObjectBlockDef.Name) Then
-                        ReDim Preserve AttributeNames(AttributeNames.Length)
-                        AttributeNames(AttributeNames.Length - 1) = n
+                        ReDim Preserve BlockKeys(BlockKeys.Length)
+                        BlockKeys(BlockKeys.Length - 1) = n
                     End If
                     n = n + 1
                     temp = iniFile.GetString("AutoCad.Frame.F" & iList, n, "")
@@ -392,7 +392,7 @@ Partial Public Class FormMain
 
             Next ObjectBlockDef
 
-            If AttributeNames.Length = 0 Then
+            If BlockKeys.Length = 0 Then
 
                 noOfErrors = noOfErrors + 1
                 temptext = "<tr><td class=""nmiddle""><b>Ritningsram per layout</b></td><td class=""wmiddle""><font color=red><img src=cancel.gif>Hittade ingen godkänd ritningsram.</font></td></tr>"
@@ -404,29 +404,29 @@ Partial Public Class FormMain
                 Dim DWGLayout As OdaX.IAcadLayout
                 Dim ObjectBlockRef As OdaX.IAcadBlockReference
                 Dim Found As Boolean
-                Dim FoundErr2 As Boolean
+                Dim BlockApplies As Boolean
 
                 temptext = ""
 
                 For Each DWGLayout In odaApp.ActiveDocument.Layouts
 
                     Found = False
-                    FoundErr2 = False
+                    BlockApplies = False
 
-                    For n = 0 To AttributeNames.Length - 1
+                    For n = 0 To BlockKeys.Length - 1
 
-                        Dim temp2 As String = iniFile.GetString("AutoCad.Frame.F" & iList, AttributeNames(n) & ".Model", "False")
-                        temp3 = iniFile.GetString("AutoCad.Frame.F" & iList, AttributeNames(n) & ".Layout", "False")
+                        Dim forModel As String = iniFile.GetString("AutoCad.Frame.F" & iList, BlockKeys(n) & ".Model", "False")
+                        forLayouts = iniFile.GetString("AutoCad.Frame.F" & iList, BlockKeys(n) & ".Layout", "False")
 
                         ' A layout named "Model" in any case counts as model space, and every
                         ' other layout as paper space. Both flags default to "False", so a block
                         ' with neither flag never applies.
-                        If (temp2 = "True" And UCase(DWGLayout.Name) = "MODEL") Or (temp3 = "True" And UCase(DWGLayout.Name) <> "MODEL") Then
+                        If (forModel = "True" And UCase(DWGLayout.Name) = "MODEL") Or (forLayouts = "True" And UCase(DWGLayout.Name) <> "MODEL") Then
 
-                            ' FoundErr2 marks that at least one configured frame applies to this
+                            ' BlockApplies marks that at least one configured frame applies to this
                             ' layout. A layout that no frame applies to is never reported as
                             ' missing one.
-                            FoundErr2 = True
+                            BlockApplies = True
 
                             For Each ObjectEntity As Object In DWGLayout.Block
 
@@ -434,7 +434,7 @@ Partial Public Class FormMain
 
                                     ObjectBlockRef = ObjectEntity
 
-                                    If UCase(ObjectBlockRef.Name) = UCase(iniFile.GetString("AutoCad.Frame.F" & iList, AttributeNames(n), "")) Then
+                                    If UCase(ObjectBlockRef.Name) = UCase(iniFile.GetString("AutoCad.Frame.F" & iList, BlockKeys(n), "")) Then
                                         If temptext <> "" Then temptext = temptext & "<br>"
                                         If ShowAll Then temptext = temptext & "<font color=green><img src=ok.gif>" & WebUtility.HtmlEncode(DWGLayout.Name) & ": " & WebUtility.HtmlEncode(ObjectBlockRef.Name)
                                         Found = True
@@ -454,7 +454,7 @@ Partial Public Class FormMain
 
                     Next
 
-                    If FoundErr2 Then
+                    If BlockApplies Then
                         If Not Found Then
                             ' Capped at one error per check and drawing, however many layouts lack
                             ' a frame.
@@ -493,11 +493,11 @@ Partial Public Class FormMain
     ''' </summary>
     Private Sub CheckStamp(ByVal ReportList() As String, ByVal FileListErrors() As Integer, ByVal iList As Integer, ByVal iPos As Integer)
 
-        Dim AttributeNames() As String = {}
+        Dim BlockKeys() As String = {}
 
         Dim n As Integer
         Dim temp As String
-        Dim temp3 As String
+        Dim forLayouts As String
         Dim noOfErrors As Integer = 0
         Dim temptext As String = ""
         Dim ObjectBlockDef As OdaX.IAcadBlock
@@ -510,8 +510,8 @@ Partial Public Class FormMain
                 temp = iniFile.GetString("AutoCad.Stamp.F" & iList, n, "")
                 Do Until temp = ""
                     If UCase(temp) = UCase(ObjectBlockDef.Name) Then
-                        ReDim Preserve AttributeNames(AttributeNames.Length)
-                        AttributeNames(AttributeNames.Length - 1) = n
+                        ReDim Preserve BlockKeys(BlockKeys.Length)
+                        BlockKeys(BlockKeys.Length - 1) = n
                     End If
                     n = n + 1
                     temp = iniFile.GetString("AutoCad.Stamp.F" & iList, n, "")
@@ -519,7 +519,7 @@ Partial Public Class FormMain
 
             Next ObjectBlockDef
 
-            If AttributeNames.Length = 0 Then
+            If BlockKeys.Length = 0 Then
 
                 noOfErrors = noOfErrors + 1
                 temptext = "<tr><td class=""nmiddle""><b>Namnruta per layout</b></td><td class=""wmiddle""><font color=red><img src=cancel.gif>Hittade ingen godkänd namnruta.</font></td></tr>"
@@ -531,23 +531,23 @@ Partial Public Class FormMain
                 Dim DWGLayout As OdaX.IAcadLayout
                 Dim ObjectBlockRef As OdaX.IAcadBlockReference
                 Dim Found As Boolean
-                Dim FoundErr2 As Boolean
+                Dim BlockApplies As Boolean
 
                 temptext = ""
 
                 For Each DWGLayout In odaApp.ActiveDocument.Layouts
 
                     Found = False
-                    FoundErr2 = False
+                    BlockApplies = False
 
-                    For n = 0 To AttributeNames.Length - 1
+                    For n = 0 To BlockKeys.Length - 1
 
-                        Dim temp2 As String = iniFile.GetString("AutoCad.Stamp.F" & iList, AttributeNames(n) & ".Model", "False")
-                        temp3 = iniFile.GetString("AutoCad.Stamp.F" & iList, AttributeNames(n) & ".Layout", "False")
+                        Dim forModel As String = iniFile.GetString("AutoCad.Stamp.F" & iList, BlockKeys(n) & ".Model", "False")
+                        forLayouts = iniFile.GetString("AutoCad.Stamp.F" & iList, BlockKeys(n) & ".Layout", "False")
 
-                        If (temp2 = "True" And UCase(DWGLayout.Name) = "MODEL") Or (temp3 = "True" And UCase(DWGLayout.Name) <> "MODEL") Then
+                        If (forModel = "True" And UCase(DWGLayout.Name) = "MODEL") Or (forLayouts = "True" And UCase(DWGLayout.Name) <> "MODEL") Then
 
-                            FoundErr2 = True
+                            BlockApplies = True
 
                             For Each ObjectEntity As Object In DWGLayout.Block
 
@@ -555,7 +555,7 @@ Partial Public Class FormMain
 
                                     ObjectBlockRef = ObjectEntity
 
-                                    If UCase(ObjectBlockRef.Name) = UCase(iniFile.GetString("AutoCad.Stamp.F" & iList, AttributeNames(n), "")) Then
+                                    If UCase(ObjectBlockRef.Name) = UCase(iniFile.GetString("AutoCad.Stamp.F" & iList, BlockKeys(n), "")) Then
                                         If temptext <> "" Then temptext = temptext & "<br>"
                                         If ShowAll Then temptext = temptext & "<font color=green><img src=ok.gif>" & WebUtility.HtmlEncode(DWGLayout.Name) & ": " & WebUtility.HtmlEncode(ObjectBlockRef.Name)
                                         Found = True
@@ -575,7 +575,7 @@ Partial Public Class FormMain
 
                     Next
 
-                    If FoundErr2 Then
+                    If BlockApplies Then
                         If Not Found Then
                             ' Capped at one error per check and drawing, however many layouts lack
                             ' a title block.
