@@ -14,7 +14,7 @@ Partial Public Class FormMain
             checkno As Integer,
             folderfound As Boolean,
             resultmessage As String,
-            SettingsLevel2Path As IniFile
+            userSettings As IniFile
 
         ' Every list is reset to an empty array with Length 0, so a second run does not keep
         ' results from the previous one.
@@ -80,7 +80,7 @@ Partial Public Class FormMain
 
         ' Per-user settings are kept under the user's AppData folder and are opened with False as
         ' the second argument.
-        SettingsLevel2Path = New IniFile(System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData) &
+        userSettings = New IniFile(System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData) &
                                        "\DWG-kontrollanten\Settings.ini", False)
 
         reportfilename = iniFile.GetString("Report", "License", "")
@@ -207,7 +207,7 @@ Partial Public Class FormMain
         LoadFoldersAndFiles(TextBoxFolder.Text, RadioButtonFolder.Checked, checkno)
 
         '... kontrollerar mappar
-        reportfilename = SettingsLevel2Path.GetString("Settings", "MaxFilesWarning", "100")
+        reportfilename = userSettings.GetString("Settings", "MaxFilesWarning", "100")
         ' CInt throws if MaxFilesWarning in the per-user settings is not numeric. When the setting
         ' is absent, 100 is used.
         j = CInt(reportfilename)
@@ -397,7 +397,7 @@ Partial Public Class FormMain
             If FormReport.DialogResult = DialogResult.OK Then
                 ' The ReportFolder setting is read from the per-user settings file, with c:\temp\
                 ' as the fallback.
-                reportdirectory = SettingsLevel2Path.GetString("Settings", "ReportFolder", "")
+                reportdirectory = userSettings.GetString("Settings", "ReportFolder", "")
                 If reportdirectory = "" Then
                     reportdirectory = "c:\temp\"
                 End If

@@ -5,7 +5,7 @@ Partial Public Class FormMain
         Dim i As Integer
         Dim iStep As Double
 
-        Dim ProcessStart As Integer = 0
+        Dim ProgressStart As Integer = 0
 
 
         If FileList1.Length + FileList2.Length + FileList3.Length > 0 Then
@@ -184,7 +184,7 @@ DoNextFile1:
             Application.DoEvents()
         Next
 
-        ProcessStart = ProgressBar3.Value
+        ProgressStart = ProgressBar3.Value
         'Kontrollerar autocad 2
         For i = 0 To FileListAll2.Length - 1
             LabelControl.Text = "Kontrollerar filinnehåll i fil " & FileList2(i) & " "
@@ -302,9 +302,9 @@ DoNextFile1:
 DoNextFile2:
             ReportList2(i) = ReportList2(i) & "</table>"
 
-            ' ProcessStart shifts the target by what list 1 already filled, so list 2 continues
+            ' ProgressStart shifts the target by what list 1 already filled, so list 2 continues
             ' from there instead of restarting at 0.
-            While ProgressBar3.Value <= (ProcessStart + iStep * i) And ProgressBar3.Value < 100
+            While ProgressBar3.Value <= (ProgressStart + iStep * i) And ProgressBar3.Value < 100
                 ' Increment the value of the ProgressBar..
                 ProgressBar3.PerformStep()
                 ProgressBar3.Value -= 1 : ProgressBar3.Value += 1
@@ -314,7 +314,7 @@ DoNextFile2:
             Application.DoEvents()
         Next
 
-        ProcessStart = ProgressBar3.Value
+        ProgressStart = ProgressBar3.Value
         'Kontrollerar autocad 3
         For i = 0 To FileListAll3.Length - 1
             LabelControl.Text = "Kontrollerar filinnehåll i fil " & FileList3(i) & " "
@@ -429,7 +429,7 @@ DoNextFile2:
 DoNextFile3:
             ReportList3(i) = ReportList3(i) & "</table>"
 
-            While ProgressBar3.Value <= (ProcessStart + iStep * i) And ProgressBar3.Value < 100
+            While ProgressBar3.Value <= (ProgressStart + iStep * i) And ProgressBar3.Value < 100
                 ' Increment the value of the ProgressBar..
                 ProgressBar3.PerformStep()
                 ProgressBar3.Value -= 1 : ProgressBar3.Value += 1

@@ -277,13 +277,13 @@ Partial Public Class FormMain
 
     End Sub
 
-    Private Sub CheckFiles(ByVal topDir As String, ByVal justFolder As Boolean, ByVal ic As Integer)
+    Private Sub CheckFiles(ByVal topDir As String, ByVal justFolder As Boolean, ByVal checkno As Integer)
 
         ProgressBar2.PerformStep()          'ökar energin med 1, tvingar redraw bli gjord igen av progress bar
         ProgressBar2.Value = ProgressBar2.Value - 1
         ProgressBar2.Value = ProgressBar2.Value + 1
 
-        CheckFilenames(topDir, justFolder, ic)
+        CheckFilenames(topDir, justFolder, checkno)
 
         ProgressBar2.PerformStep()          'ökar energin med 1, tvingar redraw bli gjord igen av progress bar
         ProgressBar2.Value = ProgressBar2.Value - 1
@@ -495,7 +495,7 @@ Partial Public Class FormMain
 
     End Sub
 
-    Private Sub LoadFoldersAndFiles(ByVal topDir As String, ByVal justFolder As Boolean, ByVal ic As Integer)
+    Private Sub LoadFoldersAndFiles(ByVal topDir As String, ByVal justFolder As Boolean, ByVal checkno As Integer)
 
         Dim s As String
         Dim i As Integer
@@ -520,27 +520,27 @@ Partial Public Class FormMain
 
         Else
 
-            If ic = 1 Then
+            If checkno = 1 Then
                 ' ReDim Preserve to (0) leaves one slot, so in folder-only mode the list and the
                 ' filesystem list both hold only topDir.
                 ReDim Preserve DirList1(0)
                 DirList1(DirList1.Length - 1) = topDir
                 ReDim Preserve DirListFromFilesystem(0)
                 DirListFromFilesystem(DirListFromFilesystem.Length - 1) = topDir
-            ElseIf ic = 2 Then
+            ElseIf checkno = 2 Then
                 ReDim Preserve DirList2(0)
                 DirList2(DirList2.Length - 1) = topDir
                 ReDim Preserve DirListFromFilesystem(0)
                 DirListFromFilesystem(DirListFromFilesystem.Length - 1) = topDir
-            ElseIf ic = 3 Then
+            ElseIf checkno = 3 Then
                 ReDim Preserve DirList3(0)
                 DirList3(DirList3.Length - 1) = topDir
                 ReDim Preserve DirListFromFilesystem(0)
                 DirListFromFilesystem(DirListFromFilesystem.Length - 1) = topDir
             End If
             ' Numbers outside 1 to 3 load no files.
-            If ic >= 1 And ic < 4 Then
-                LoadFilelist(ic)
+            If checkno >= 1 And checkno < 4 Then
+                LoadFilelist(checkno)
             End If
 
         End If

@@ -111,7 +111,7 @@ Partial Public Class FormMain
         noOfglobalErrors = noOfglobalErrors + ErrorCount
     End Sub
 
-    Private Sub CheckFilenames(ByVal topDir As String, ByVal justFolder As Boolean, ByVal ic As Integer)
+    Private Sub CheckFilenames(ByVal topDir As String, ByVal justFolder As Boolean, ByVal checkno As Integer)
         Dim i, j As Integer
         Dim ErrorCount As Integer
         Dim Found As Boolean
@@ -121,9 +121,10 @@ Partial Public Class FormMain
         'Kontroll av filnamn efter standard på kod
         'Kallas med "kolla enda katalogen?" som parameter
         ErrorCount = 0
-        ' And binds tighter than Or, so this reads (justFolder And ic = 1) Or Not justFolder. A
-        ' whole-tree run checks every enabled list, while a single-folder run checks only list ic.
-        If justFolder And ic = 1 Or Not justFolder Then
+        ' And binds tighter than Or, so this reads (justFolder And checkno = 1) Or Not justFolder.
+        ' A whole-tree run checks every enabled list, while a single-folder run checks only list
+        ' checkno.
+        If justFolder And checkno = 1 Or Not justFolder Then
             If iniFile.GetString("Files", "Files.Name.F1", "False") = "True" Then
                 testString = iniFile.GetString("Files.Name.F1", "Filename", "")
                 If testString <> "" Then
@@ -150,7 +151,7 @@ Partial Public Class FormMain
                 End If
             End If
         End If
-        If justFolder And ic = 2 Or Not justFolder Then
+        If justFolder And checkno = 2 Or Not justFolder Then
             If iniFile.GetString("Files", "Files.Name.F2", "False") = "True" Then
                 testString = iniFile.GetString("Files.Name.F2", "Filename", "")
                 If testString <> "" Then
@@ -172,7 +173,7 @@ Partial Public Class FormMain
                 End If
             End If
         End If
-        If justFolder And ic = 3 Or Not justFolder Then
+        If justFolder And checkno = 3 Or Not justFolder Then
             If iniFile.GetString("Files", "Files.Name.F3", "False") = "True" Then
                 testString = iniFile.GetString("Files.Name.F3", "Filename", "")
                 If testString <> "" Then

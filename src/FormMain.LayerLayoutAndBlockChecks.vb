@@ -152,9 +152,9 @@ Partial Public Class FormMain
     ''' <summary>
     ''' The layout count check runs before the filename check, so their rows appear in that order.
     ''' </summary>
-    Private Sub CheckLayouts(ByVal ReportList() As String, ByVal FileErrorsList() As Integer, ByVal iList As Integer, ByVal iPos As Integer)
-        CheckLayoutsMaximum(ReportList, FileErrorsList, iList, iPos)
-        CheckLayoutsFilename(ReportList, FileErrorsList, iList, iPos)
+    Private Sub CheckLayouts(ByVal ReportList() As String, ByVal FileListErrors() As Integer, ByVal iList As Integer, ByVal iPos As Integer)
+        CheckLayoutsMaximum(ReportList, FileListErrors, iList, iPos)
+        CheckLayoutsFilename(ReportList, FileListErrors, iList, iPos)
     End Sub
 
     Private Sub CheckLayoutsMaximum(ByVal ReportList() As String, ByVal FileListErrors() As Integer, ByVal iList As Integer, ByVal iPos As Integer)

@@ -138,9 +138,9 @@ Partial Public Class FormMain
                     For Each layout In odaApp.ActiveDocument.Layouts
                         ' A layout is listed once for every block reference to this xref it holds,
                         ' so a name can repeat.
-                        For Each name As Object In layout.Block
-                            If name.ObjectName = "AcDbBlockReference" Then
-                                Dim b As OdaX.IAcadBlockReference = CType(name, OdaX.IAcadBlockReference)
+                        For Each entity As Object In layout.Block
+                            If entity.ObjectName = "AcDbBlockReference" Then
+                                Dim b As OdaX.IAcadBlockReference = CType(entity, OdaX.IAcadBlockReference)
                                 If xref.Name = b.Name Then
                                     If layoutIPR = "" Then
                                         layoutIPR = layout.Name

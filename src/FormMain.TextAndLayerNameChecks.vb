@@ -34,18 +34,18 @@ Partial Public Class FormMain
 
         Dim arrFontList() As String = {}
         Dim bIsFoundInArray As Boolean
-        Dim bIsFontAprooved As Boolean
+        Dim bIsFontApproved As Boolean
 
         Dim dFontSize As Double
         Dim fTol As Double
 
-        Dim y As Object
+        Dim ltscale As Object
 
         Dim entity As Object
 
-        Dim secs As OdaX.IAcadModelSpace
+        Dim modelSpace As OdaX.IAcadModelSpace
         Dim layouts As OdaX.IAcadLayouts
-        Dim layoutDim As OdaX.IAcadLayout
+        Dim layout As OdaX.IAcadLayout
         Dim paperSpace As OdaX.IAcadPaperSpace
 
 
@@ -69,15 +69,15 @@ Partial Public Class FormMain
 
                 layouts = odaApp.ActiveDocument.Layouts
 
-                For Each layoutDim In layouts
+                For Each layout In layouts
 
                     ' The layout named MODEL (in any case) is read through ModelSpace, and every
                     ' other layout through PaperSpace.
-                    If layoutDim.Name.ToUpper = "MODEL" Then
+                    If layout.Name.ToUpper = "MODEL" Then
 
                         ' FÖR ALLA ENTITY I SPACEN...
-                        secs = odaApp.ActiveDocument.ModelSpace
-                        For Each x In secs
+                        modelSpace = odaApp.ActiveDocument.ModelSpace
+                        For Each x In modelSpace
 
 
                             ' This flag first marks that the entity is text or mtext, and further
@@ -93,7 +93,7 @@ Partial Public Class FormMain
 
                                 ' LETA UPP FONTEN OCH KONTROLLERA MOT FONTLIST
                                 '----------------------------------------------
-                                bIsFontAprooved = False
+                                bIsFontApproved = False
                                 ' Style names are compared case-insensitively, and only the first
                                 ' matching style is used.
                                 For Each txtstyle In odaApp.ActiveDocument.TextStyles
@@ -127,7 +127,7 @@ Partial Public Class FormMain
                                         Do While strFont <> ""
 
                                             If UCase(strFont) = UCase(FontName) Then
-                                                bIsFontAprooved = True
+                                                bIsFontApproved = True
                                                 Exit Do
                                             End If
 
@@ -152,7 +152,7 @@ Partial Public Class FormMain
 
                                 ' LETA UPP FONTEN OCH KONTROLLERA MOT FONTLIST
                                 '----------------------------------------------
-                                bIsFontAprooved = False
+                                bIsFontApproved = False
 
 
                                 For Each txtstyle In odaApp.ActiveDocument.TextStyles
@@ -177,7 +177,7 @@ Partial Public Class FormMain
                                         Do While strFont <> ""
 
                                             If UCase(strFont) = UCase(FontName) Then
-                                                bIsFontAprooved = True
+                                                bIsFontApproved = True
                                                 Exit Do
                                             End If
 
@@ -194,7 +194,7 @@ Partial Public Class FormMain
 
                             ' NU FORTSÄTTER FONTKONTROLLEN 
                             '------------------------------
-                            If bIsFoundInArray And Not bIsFontAprooved Then
+                            If bIsFoundInArray And Not bIsFontApproved Then
                                 ' arrFontList starts empty (UBound -1), so the first time this
                                 ' loop does not run. This membership test is case-sensitive,
                                 ' unlike the approval test above.
@@ -231,7 +231,7 @@ Partial Public Class FormMain
                         ' PaperSpace returns the entities of the active layout, so each paper
                         ' layout must be made active before it is read. The document is left on
                         ' the last layout visited.
-                        odaApp.ActiveDocument.ActiveLayout = layoutDim
+                        odaApp.ActiveDocument.ActiveLayout = layout
 
                         paperSpace = odaApp.ActiveDocument.PaperSpace
 
@@ -249,7 +249,7 @@ Partial Public Class FormMain
 
                                 ' LETA UPP FONTEN OCH KONTROLLERA MOT FONTLIST
                                 '----------------------------------------------
-                                bIsFontAprooved = False
+                                bIsFontApproved = False
                                 For Each txtstyle In odaApp.ActiveDocument.TextStyles
 
                                     If UCase(itxt.StyleName) = UCase(txtstyle.Name) Then
@@ -275,7 +275,7 @@ Partial Public Class FormMain
                                         Do While strFont <> ""
 
                                             If UCase(strFont) = UCase(FontName) Then
-                                                bIsFontAprooved = True
+                                                bIsFontApproved = True
                                                 Exit Do
                                             End If
 
@@ -300,7 +300,7 @@ Partial Public Class FormMain
 
                                 ' LETA UPP FONTEN OCH KONTROLLERA MOT FONTLIST
                                 '----------------------------------------------
-                                bIsFontAprooved = False
+                                bIsFontApproved = False
 
 
                                 For Each txtstyle In odaApp.ActiveDocument.TextStyles
@@ -325,7 +325,7 @@ Partial Public Class FormMain
                                         Do While strFont <> ""
 
                                             If UCase(strFont) = UCase(FontName) Then
-                                                bIsFontAprooved = True
+                                                bIsFontApproved = True
                                                 Exit Do
                                             End If
 
@@ -342,7 +342,7 @@ Partial Public Class FormMain
 
                             ' NU FORTSÄTTER FONTKONTROLLEN 
                             '------------------------------
-                            If bIsFoundInArray And Not bIsFontAprooved Then
+                            If bIsFoundInArray And Not bIsFontApproved Then
                                 bIsFoundInArray = False
                                 For i = 0 To UBound(arrFontList)
                                     If arrFontList(i) = FontName Then
@@ -370,7 +370,7 @@ Partial Public Class FormMain
 
                     End If
 
-                Next layoutDim
+                Next layout
 
             Catch ex As Exception
 
@@ -423,19 +423,19 @@ Partial Public Class FormMain
 
                 layouts = odaApp.ActiveDocument.Layouts
 
-                For Each layoutDim In layouts
+                For Each layout In layouts
 
-                    If layoutDim.Name.ToUpper = "MODEL" Then
+                    If layout.Name.ToUpper = "MODEL" Then
                         ' LTSCALE is read once and used to divide every model space height. Paper
                         ' space heights are not divided.
-                        y = odaApp.ActiveDocument.GetVariable("LTSCALE")
+                        ltscale = odaApp.ActiveDocument.GetVariable("LTSCALE")
 
                         ' FÖR ALLA ENTITY I SPACEN...
-                        secs = odaApp.ActiveDocument.ModelSpace
-                        For Each entity In secs
+                        modelSpace = odaApp.ActiveDocument.ModelSpace
+                        For Each entity In modelSpace
 
                             bIsFoundInArray = False
-                            bIsFontAprooved = False
+                            bIsFontApproved = False
 
                             ' OM OBJEKTET ÄR EN TEXT
                             '------------------------
@@ -449,7 +449,7 @@ Partial Public Class FormMain
 
                                 ' kontrollera så höjden är inom toleransramarna
                                 '-----------------------------------------------
-                                dFontSize = Math.Round(itxt.Height / y, 1)
+                                dFontSize = Math.Round(itxt.Height / ltscale, 1)
 
 
                                 i = 1
@@ -464,7 +464,7 @@ Partial Public Class FormMain
                                     ' example, list 2.5 with tolerance 0.2 accepts 2.4 and 2.6.
                                     ' The loop reads the whole list even after a match.
                                     If System.Math.Abs(dFontSize - CDbl(strFont)) <= fTol Then
-                                        bIsFontAprooved = True
+                                        bIsFontApproved = True
 
                                     End If
 
@@ -486,14 +486,14 @@ Partial Public Class FormMain
 
                                 ' kontrollera så höjden är inom toleransramarna
                                 '-----------------------------------------------
-                                dFontSize = Math.Round(mtxt.Height / y, 1)
+                                dFontSize = Math.Round(mtxt.Height / ltscale, 1)
 
                                 i = 1
                                 strFont = iniFile.GetString("AutoCad.Text.Size.F" & iList, i, "")
                                 Do While strFont <> ""
 
                                     If System.Math.Abs(dFontSize - CDbl(strFont)) <= fTol Then
-                                        bIsFontAprooved = True
+                                        bIsFontApproved = True
                                     End If
 
                                     i = i + 1
@@ -505,7 +505,7 @@ Partial Public Class FormMain
 
                             ' NU FORTSÄTTER STORLKEKONTROLLEN om nodvändigt
                             '-------------------------------------------
-                            If bIsFoundInArray And Not bIsFontAprooved Then
+                            If bIsFoundInArray And Not bIsFontApproved Then
                                 bIsFoundInArray = False
                                 For i = 0 To UBound(arrFontList)
                                     If arrFontList(i) = CStr(dFontSize) Then
@@ -534,13 +534,13 @@ Partial Public Class FormMain
 
                     Else
 
-                        odaApp.ActiveDocument.ActiveLayout = layoutDim
+                        odaApp.ActiveDocument.ActiveLayout = layout
 
                         paperSpace = odaApp.ActiveDocument.PaperSpace
                         For Each entity In paperSpace
 
                             bIsFoundInArray = False
-                            bIsFontAprooved = False
+                            bIsFontApproved = False
 
                             ' OM OBJEKTET ÄR EN TEXT
                             '------------------------
@@ -561,7 +561,7 @@ Partial Public Class FormMain
                                 Do While strFont <> ""
 
                                     If System.Math.Abs(dFontSize - CDbl(strFont)) <= fTol Then
-                                        bIsFontAprooved = True
+                                        bIsFontApproved = True
 
                                     End If
 
@@ -590,7 +590,7 @@ Partial Public Class FormMain
                                 Do While strFont <> ""
 
                                     If System.Math.Abs(dFontSize - CDbl(strFont)) <= fTol Then
-                                        bIsFontAprooved = True
+                                        bIsFontApproved = True
                                     End If
 
                                     i = i + 1
@@ -602,7 +602,7 @@ Partial Public Class FormMain
 
                             ' NU FORTSÄTTER STORLKEKONTROLLEN om nodvändigt
                             '-------------------------------------------
-                            If bIsFoundInArray And Not bIsFontAprooved Then
+                            If bIsFoundInArray And Not bIsFontApproved Then
                                 bIsFoundInArray = False
                                 For i = 0 To UBound(arrFontList)
                                     If arrFontList(i) = CStr(dFontSize) Then
@@ -627,7 +627,7 @@ Partial Public Class FormMain
 
                         Next entity
                     End If
-                Next layoutDim
+                Next layout
 
 
 
