@@ -229,8 +229,7 @@ Partial Public Class FormMain
                         ' matter. Any value other than the two known ones skips the test.
                         If UCase(test) = "RELATIVE" Then
                             ' A path counts as relative if it contains "..\" or ".\" anywhere.
-                            ' Everything else, including a bare file name, counts as absolute at
-                            ' 213.
+                            ' Everything else, including a bare file name, counts as absolute.
                             If InStr(xref.Path, "..\") = 0 And InStr(xref.Path, ".\") = 0 Then
                                 If report2 = "" Then
                                     report2 = xrefHeader
